@@ -16,7 +16,7 @@ Public Class clsQuaneVelApplication
     Private m_SingleinstanceMutex As Threading.Mutex = Nothing
 
     ''' <summary>
-    ''' Six slots, indices 0 to 5; startup sets only 0 to 4, so index 5 stays False.
+    ''' Six slots, indices 0 to 5, one for each user role; startup sets all six.
     ''' </summary>
     Private m_UserRoleFlag() As Boolean = New Boolean(5) {}
 
@@ -340,11 +340,11 @@ Public Class clsQuaneVelApplication
         'Set Apartmentstate of Current Thread
         ThreadTypFilter = UCase(Trim(CStr(PWUtil5.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, KeyMain, "", "ApartmentThreadType", ""))))
         ' Only "MTA" after trimming and upper-casing selects MTA; a missing or other value gives
-        ' STA.
+        ' STA. The state is set only where it differs, as a running thread may refuse any change.
         If ThreadTypFilter = "MTA" Then
-            Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.MTA)
+            If Threading.Thread.CurrentThread.GetApartmentState() <> Threading.ApartmentState.MTA Then Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.MTA)
         Else
-            Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.STA)
+            If Threading.Thread.CurrentThread.GetApartmentState() <> Threading.ApartmentState.STA Then Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.STA)
         End If
 
         'set language and currentthread.cultureninfo
@@ -428,12 +428,13 @@ Public Class clsQuaneVelApplication
 
 
             ' Flag k is True when the role is at least k+1; e.g. role 3 sets flags 0 to 2 and
-            ' leaves 3 and 4 False.
+            ' leaves 3 to 5 False.
             m_UserRoleFlag(0) = CInt(PWUA.UserRole) >= 1
             m_UserRoleFlag(1) = CInt(PWUA.UserRole) >= 2
             m_UserRoleFlag(2) = CInt(PWUA.UserRole) >= 3
             m_UserRoleFlag(3) = CInt(PWUA.UserRole) >= 4
             m_UserRoleFlag(4) = CInt(PWUA.UserRole) >= 5
+            m_UserRoleFlag(5) = CInt(PWUA.UserRole) >= 6
 
         End If
 
