@@ -3,24 +3,27 @@
 Friend Module modRequest
 
     ''' <summary>
-    ''' Runs work, and returns its state completed, with work's exception if it threw.
+    ''' Runs work, and returns its state completed with work's result, or with work's exception if
+    ''' it threw, which End then throws.
     ''' </summary>
-    Public Function Run(ByVal work As Action, ByVal callback As AsyncCallback, ByVal state As Object) As IAsyncResult
-        Dim result As New AsyncResultNoResult(callback, state)
-        Dim failure As Exception = Nothing
+    Public Function Run(Of TResult)(ByVal work As Func(Of TResult), ByVal callback As AsyncCallback, ByVal state As Object) As IAsyncResult
+        Dim result As New AsyncResult(Of TResult)(callback, state)
+        Dim value As TResult
         Try
-            work()
+            value = work()
         Catch ex As Exception
-            failure = ex
+            CType(result, AsyncResultNoResult).SetAsCompleted(ex, True)
+            Return result
         End Try
-        result.SetAsCompleted(failure, True)
+        result.SetAsCompleted(value, True)
         Return result
     End Function
 
-    Public Function Run(Of TResult)(ByVal work As Func(Of TResult), ByVal callback As AsyncCallback, ByVal state As Object) As IAsyncResult
-        Dim result As New AsyncResult(Of TResult)(callback, state)
-        result.SetAsCompleted(work(), True)
-        Return result
+    Public Function Run(ByVal work As Action, ByVal callback As AsyncCallback, ByVal state As Object) As IAsyncResult
+        Return Run(Function()
+                       work()
+                       Return True
+                   End Function, callback, state)
     End Function
 
     ''' <summary>

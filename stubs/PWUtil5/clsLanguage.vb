@@ -31,8 +31,8 @@ Public Class clsLanguage
             Return
         End If
         Dim texts As New Dictionary(Of String, String)
-        For Each line As String In IO.File.ReadAllLines(file).Where(Function(l) l.Contains("="))
-            texts(line.Substring(0, line.IndexOf("="c)).Trim()) = line.Substring(line.IndexOf("="c) + 1)
+        For Each parts As String() In IO.File.ReadAllLines(file).Select(Function(line) line.Split({"="c}, 2)).Where(Function(p) p.Length = 2)
+            texts(parts(0).Trim()) = parts(1)
         Next
         m_Texts = texts
         If texts.ContainsKey("LCID") Then _SelectedLCID = CInt(texts("LCID"))

@@ -57,8 +57,8 @@ Public Class clsCmdLine
                                               Select word.Value.Replace("""", "")
         If withprogrampath Then words = words.Skip(1)
         For Each word As String In words.Where(Function(w) w.StartsWith("/"))
-            Dim parts() As String = word.Substring(1).Split("="c)
-            m_Entries.Add(New clsCmdLineEntry(parts(0), If(parts.Length > 1, word.Substring(parts(0).Length + 2), "")))
+            Dim parts() As String = word.Substring(1).Split({"="c}, 2)
+            m_Entries.Add(New clsCmdLineEntry(parts(0), If(parts.Length > 1, parts(1), "")))
         Next
     End Sub
 
