@@ -340,11 +340,12 @@ Public Class clsQuaneVelApplication
         'Set Apartmentstate of Current Thread
         ThreadTypFilter = UCase(Trim(CStr(PWUtil5.clsRegistry.GetRegValue(Microsoft.Win32.Registry.LocalMachine, KeyMain, "", "ApartmentThreadType", ""))))
         ' Only "MTA" after trimming and upper-casing selects MTA; a missing or other value gives
-        ' STA. The state is set only where it differs, as a running thread may refuse any change.
+        ' STA. The state is set only while the thread has none yet: a running thread that has one
+        ' keeps it, as changing it throws.
         If ThreadTypFilter = "MTA" Then
-            If Threading.Thread.CurrentThread.GetApartmentState() <> Threading.ApartmentState.MTA Then Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.MTA)
+            If Threading.Thread.CurrentThread.GetApartmentState() = Threading.ApartmentState.Unknown Then Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.MTA)
         Else
-            If Threading.Thread.CurrentThread.GetApartmentState() <> Threading.ApartmentState.STA Then Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.STA)
+            If Threading.Thread.CurrentThread.GetApartmentState() = Threading.ApartmentState.Unknown Then Threading.Thread.CurrentThread.SetApartmentState(Threading.ApartmentState.STA)
         End If
 
         'set language and currentthread.cultureninfo

@@ -542,7 +542,9 @@ Public Module modUseCase
         ' Each project node appears once, even when several plant nodes share it.
         Dim projectNodeList As List(Of IQuaneVelProjectNode) = GetAllProjectNodesFromPlantNode(plantNode)
 
-        objDiag.BeginDiagnosisUpdate(clsGuid.GetGuid(False), projectNodeList.AsReadOnly(), False, 0, Nothing, Nothing)
+        If objDiag IsNot Nothing Then
+            objDiag.BeginDiagnosisUpdate(clsGuid.GetGuid(False), projectNodeList.AsReadOnly(), False, 0, Nothing, Nothing)
+        End If
     End Sub
     ''' <summary>
     ''' Recursive list of ProjectNodes from a subtree of Plantnodes

@@ -22,6 +22,8 @@ Public Class ApplicationTests
     Public Sub Start_LoadsKernelAddinsAndMainForm()
         RunSta(Sub()
             AddAddin("Demo")
+            ' The running STA thread keeps its apartment when the setting asks for MTA.
+            Registry.LocalMachine.CreateSubKey("SOFTWARE\QuaneVel").SetValue("ApartmentThreadType", "MTA")
             Dim mainform As New Form
             Dim application As New clsQuaneVelApplication(Nothing)
             Assert.True(application.Initialize(Function(cmdline) mainform, Nothing))
@@ -35,6 +37,7 @@ Public Class ApplicationTests
             Assert.Equal(1033, application.MainLanguage.SelectedLCID)
             Assert.Equal("Demo", application.AddinWrapperList.Single().Name, ignoreCase:=True)
             Assert.False(application.SandBoxMode)
+            Assert.Equal(Threading.ApartmentState.STA, Threading.Thread.CurrentThread.GetApartmentState())
             application.Shutdown()
         End Sub)
     End Sub
