@@ -228,7 +228,7 @@ Public Module modUseCase
     Private Function IsValidParent(ByVal catalognod As IQuaneVelCatalogueNode, ByVal parentnod As IQuaneVelProjectNode) As Boolean
         Dim protreq As ReadOnlyCollection(Of QuaneVelProtocol) = Nothing
         Dim protsup As ReadOnlyCollection(Of QuaneVelProtocol) = Nothing
-        Dim i, j As Long
+        Dim i, j As Integer
 
         ' Without a parent, the device is valid only if it requires no protocol.
         If parentnod Is Nothing Then
@@ -247,7 +247,7 @@ Public Module modUseCase
             ' with a parent gives False.
             For i = 0 To protsup.Count - 1
                 For j = 0 To protreq.Count - 1
-                    If protsup(CInt(i)).Id = protreq(CInt(j)).Id Then
+                    If protsup(i).Id = protreq(j).Id Then
                         ' protocol is supported
                         '  ! only one required protocol will be found !
                         IsValidParent = True
