@@ -129,15 +129,15 @@ Public Class clsQuaneVelApplication
             m_SingleinstanceMutex = New Threading.Mutex(True, SingleInstanceMutexID, result)
 
             If Not result Then
-                Dim checkValue As Integer
+                Dim windowHandle As Integer
                 Dim LPClass As String = Nothing
                 ' The other instance is found by a window title built from the mutex ID; startup
                 ' creates the communication window with the same ID.
                 Dim LPWind As String = SingleInstanceMutexID + "######QUANEVEL######"
-                checkValue = FindWindow(LPClass, LPWind)
+                windowHandle = FindWindow(LPClass, LPWind)
 
                 ' When no window is found, result stays False and Initialize returns False.
-                If (checkValue <> 0) Then
+                If (windowHandle <> 0) Then
                     Dim secondinstancedatasendresult As Boolean
 
                     'check for commandline arguments
@@ -149,7 +149,7 @@ Public Class clsQuaneVelApplication
                         SecondCmdlineArg = SecondCmdlineArg & CmdLineArgs(i) & " "
                     Next
 
-                    secondinstancedatasendresult = SendDataToWindow(New IntPtr(checkValue), SecondCmdlineArg.TrimEnd)
+                    secondinstancedatasendresult = SendDataToWindow(New IntPtr(windowHandle), SecondCmdlineArg.TrimEnd)
                     ' If the running instance could not take the arguments, this process starts as
                     ' a full instance anyway.
                     If Not secondinstancedatasendresult Then
@@ -188,8 +188,7 @@ Public Class clsQuaneVelApplication
             End If
 
             If retValue Then
-                ' QuaneVelStartup returns a Boolean boxed as Object.
-                retValue = CBool(QuaneVelStartup(cmdline, SingleInstanceMutexID))
+                retValue = QuaneVelStartup(cmdline, SingleInstanceMutexID)
             End If
 
             If retValue Then
@@ -284,7 +283,7 @@ Public Class clsQuaneVelApplication
     ''' Returns Boolean True only if the kernel loaded, initialized and the UI kernel finished
     ''' setup.
     ''' </summary>
-    Private Function QuaneVelStartup(ByVal cmdline As clsCmdLine, ByVal singleinstancemutexid As String) As Object
+    Private Function QuaneVelStartup(ByVal cmdline As clsCmdLine, ByVal singleinstancemutexid As String) As Boolean
         Dim retValue As Boolean = True
 
 
